@@ -23,8 +23,7 @@ Public Class Form2
     Private k As New ErrorWordDetector(SegmentationAlgorithm.CHOUNNAT)
 
     ''' <summary>
-    ''' Each piece is written by setting SelectionColor and then SelectedText, so after the box is
-    ''' cleared every piece is added at the caret and keeps its own color.
+    ''' Each piece is added at the end of the cleared box by addPiece, in its own color.
     ''' </summary>
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Dim word As SegWord
@@ -44,10 +43,9 @@ Public Class Form2
                 ' In Visual Basic, comparing a String to Nothing with = is also true for an empty
                 ' string, so an empty tag counts as untagged.
                 If word.tag = Nothing Then
-                    rtxEditDistance.SelectionColor = Color.Black
                     ' With no ce the word gets an empty list, for example "w()-".
                     If (word.ce Is Nothing) Then
-                        rtxEditDistance.SelectedText = word.Word + "()-"
+                        addPiece(Color.Black, word.Word + "()-")
                     Else
                         If diction = KhDictionary.CHOUNNAT_DICTIONARY Then
                         Else
@@ -61,20 +59,30 @@ Public Class Form2
                         For i As Integer = 0 To words.Length - 1
                             ceWords = ceWords & words(i).word & ","
                         Next i
-                        rtxEditDistance.SelectedText = ceWords & ")-"
+                        addPiece(Color.Black, ceWords & ")-")
                     End If
                 Else
-                    rtxEditDistance.SelectionColor = Color.Gray
-                    rtxEditDistance.SelectedText = word.Word + "( " + word.tag + " )-"
+                    addPiece(Color.Gray, word.Word + "( " + word.tag + " )-")
 
                 End If
             Else
-                rtxEditDistance.SelectionColor = Color.Red
-                rtxEditDistance.SelectedText = word.Word + "-"
+                addPiece(Color.Red, word.Word + "-")
             End If
         Next
 
 
+    End Sub
+
+    ''' <summary>
+    ''' The piece is colored once it is in place: Mono's RichTextBox drops a color set on an empty
+    ''' selection, so setting SelectionColor before SelectedText left every piece black.
+    ''' </summary>
+    Private Sub addPiece(ByVal color As Color, ByVal text As String)
+        Dim start As Integer = rtxEditDistance.TextLength
+        rtxEditDistance.SelectedText = text
+        rtxEditDistance.Select(start, text.Length)
+        rtxEditDistance.SelectionColor = color
+        rtxEditDistance.Select(rtxEditDistance.TextLength, 0)
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
