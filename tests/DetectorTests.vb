@@ -1,0 +1,69 @@
+Imports PLCKCCDetector
+Imports PLCCEGenerator
+
+''' <summary>
+''' The rules that the buttons rest on, through the classes as ErrorWordDetector joins them, on the
+''' word lists and the corpus that ship with the program.
+''' </summary>
+Public Class DetectorTests
+    Private ReadOnly k As New ErrorWordDetector()
+
+    Private Function Words(ByVal segs As Collection) As String
+        Dim s As String = ""
+        For Each w As SegWord In segs
+            s &= w.Word & If(w.state, "+", "!") & If(w.tag, "") & "|"
+        Next
+        Return s
+    End Function
+
+    <Fact>
+    Public Sub ClustersJoinBackAndKeysDropVowelsAndSigns()
+        Dim kcc As New KCCGenerator
+        Dim clusters As Collection = kcc.convertToKCCBufferArrays("សាលារៀន")
+        Assert.Equal(New String() {"សា", "លា", "រៀ", "ន"}, (From c As Char() In clusters Select kcc.reformKCC(c)).ToArray())
+        Assert.Equal(1, kcc.convertToKCCBufferArrays("ខ្ញុំ").Count)
+        Dim ce As New CEGenerator
+        Assert.Equal("សលរន", ce.generateCE("សាលារៀន"))
+        Assert.Equal("សលរន", ce.generateCE("សាលារាន"))
+        Assert.Equal("ខ្ញ", ce.generateCE("ខ្ញុំ"))
+        Assert.Equal("ab ក", ce.generateCE("ab ក"))
+    End Sub
+
+    <Fact>
+    Public Sub KhanIsKhmerAndTheRepeatMarkIsNot()
+        Dim r As New KhmerCharacterRecognizer
+        Assert.True(r.isKhmerCharacter("។"c))
+        Assert.False(r.isKhmerCharacter("ៗ"c))
+        Assert.False(r.isKhmerCharacter("a"c))
+    End Sub
+
+    <Fact>
+    Public Sub DictionaryFindsWordsByKeyInChounnatAndInBothLists()
+        Dim d As KhmerDictionary = k.dicts.khDictionary
+        Assert.True(d.existWordInChounnat("សលរន", "សាលារៀន"))
+        Assert.False(d.existWordInChounnat("សលរន", "សាលារាន"))
+        Assert.False(d.existCEInChounnat("កព្យទរ"))
+        Assert.True(d.existCEInChAndRoyal("កព្យទរ"))
+        Assert.True(d.existWordInChAndRoyal("កព្យទរ", "កុំព្យូទ័រ"))
+        Assert.Equal("ការ", d.getWordsFromChAndRoyal("ករ").Single().word)
+        Assert.Null(d.getWordsFromChAndRoyal("ឃឃ"))
+    End Sub
+
+    <Fact>
+    Public Sub NamesAreTaggedAndTheChounnatPassRejectsRoyalOnlyWords()
+        Assert.Equal("ភ្នំពេញ+Place| +|ហ្វេសប៊ុក+Roman| +|អាស៊ាន+Organization| +|កុំព្យូទ័រ+|", Words(k.getBestSegmentations("ភ្នំពេញ ហ្វេសប៊ុក អាស៊ាន កុំព្យូទ័រ", KhDictionary.MIX_DICTIONARY)))
+        Assert.Equal("ខ្ញុំ+|កុំព្យូទ័រ!|", Words(k.getBestSegmentations("ខ្ញុំកុំព្យូទ័រ", KhDictionary.CHOUNNAT_DICTIONARY)))
+    End Sub
+
+    <Fact>
+    Public Sub CorpusCountsPairsFollowersAndWords()
+        Dim c As BigramCorpus = k.dicts.plcCorpus
+        Assert.Equal(3, c.getBigramCount("<BOS>", "ខ្ញុំ"))
+        Assert.Equal(1, c.getBigramCount("ការងារ", "<EOS>"))
+        Assert.Equal(0, c.getBigramCount("ទៅ", "<EOS>"))
+        Assert.Equal(3, c.getBigramType("<BOS>"))
+        Assert.Equal(5, c.getBigramToken("<BOS>"))
+        Assert.Equal(3, c.getBigramToken("ខ្ញុំ"))
+        Assert.Equal(16, c.getVocabulary())
+    End Sub
+End Class
