@@ -283,8 +283,8 @@ Public Class ErrorWordDetector
     End Function
 
     ''' <summary>
-    ''' Picks one candidate per part with getBestSegments and appends its words as plain strings,
-    ''' not as SegWord objects.
+    ''' Picks one candidate per part with getBestSegments and appends its words as SegWord objects
+    ''' marked valid, so that the CHOUNNAT pass judges them as it does after maximum matching.
     ''' </summary>
     Public Function BigramMatching(ByVal segments() As Collection) As Collection
         Dim maxs() As String
@@ -295,7 +295,7 @@ Public Class ErrorWordDetector
                 maxs = getBestSegments(segments(i))
 
                 For j = 0 To maxs.Length - 1
-                    totals.Add(maxs(j))
+                    totals.Add(New SegWord(maxs(j), True))
                 Next
             Next
             Return totals
@@ -324,17 +324,30 @@ Public Class ErrorWordDetector
             Throw New Exception(ex.Message)
         End Try
     End Function
+    ''' <summary>
+    ''' Returns the two candidates with the lowest wittenBellLogProbability scores, best first, or
+    ''' the only candidate of a part that has one.
+    ''' </summary>
     Public Function getTheMaxTwoSegments(ByVal seg As Collection) As String()()
         Dim i As Int32, j As Int32, arrMax(,) As String, MIN As Double = 30000, s As Double
+        Dim j2 As Int32, MIN2 As Double = 30000
         Try
             For i = 1 To seg.Count
                 s = wittenBellLogProbability(seg.Item(i))
                 If MIN > s Then
+                    MIN2 = MIN
+                    j2 = j
                     MIN = s
                     j = i
+                ElseIf MIN2 > s Then
+                    MIN2 = s
+                    j2 = i
                 End If
             Next
-
+            If j2 = 0 Then
+                Return New String()() {seg.Item(j)}
+            End If
+            Return New String()() {seg.Item(j), seg.Item(j2)}
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try

@@ -56,6 +56,29 @@ Public Class DetectorTests
     End Sub
 
     <Fact>
+    Public Sub BigramSegmentationPicksTheSplitTheCorpusSupports()
+        Assert.Equal("ខ្ញុំ+|ធ្វើ+|ការងារ+|កុំព្យូទ័រ+|", Words(k.getBestSegmentations("ខ្ញុំធ្វើការងារកុំព្យូទ័រ", KhDictionary.MIX_DICTIONARY, SegmentationAlgorithm.BIGRAM_BASED)))
+        Assert.Equal("ខ្ញុំ+|ធ្វើ+|ការងារ+|កុំព្យូទ័រ!|", Words(k.getBestSegmentations("ខ្ញុំធ្វើការងារកុំព្យូទ័រ", KhDictionary.CHOUNNAT_DICTIONARY, SegmentationAlgorithm.BIGRAM_BASED)))
+    End Sub
+
+    <Fact>
+    Public Sub TheMaxTwoSegmentsComeBestFirstOrAlone()
+        ' The candidates come as ធ្វើ-ការ-ងារ, ធ្វើ-ការងារ, ធ្វើការ-ងារ: the second scores best.
+        Dim two As String()() = k.getTheMaxTwoSegments(k.getSegments("ធ្វើការងារ", KhDictionary.MIX_DICTIONARY)(0))
+        Assert.Equal(New String()() {New String() {"ធ្វើ", "ការងារ"}, New String() {"ធ្វើការ", "ងារ"}}, two)
+        Assert.Equal(New String()() {New String() {"ខ្ញុំ"}}, k.getTheMaxTwoSegments(k.getSegments("ខ្ញុំ", KhDictionary.MIX_DICTIONARY)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub WittenBellScoresASeenAndAnUnseenPair()
+        ' (<BOS>, ខ្ញុំ) is seen 3 times, <BOS> has T = 3 followers in N = 5 pairs: 3·5/8 = 1.875.
+        ' (ទៅ, <EOS>) is unseen, ទៅ has T = N = 1 and V = 16: (1/(16² − 1))·(1/2) = 1/510.
+        Dim words As String() = {"ខ្ញុំ", "ទៅ"}
+        Assert.Equal(Math.Abs(Math.Log(1.875 / 5, 2)) + Math.Log(510, 2), k.wittenBellLogProbability(words), 9)
+        Assert.Equal(1.875 / 510, k.wittenBellProbability(words), 12)
+    End Sub
+
+    <Fact>
     Public Sub CorpusCountsPairsFollowersAndWords()
         Dim c As BigramCorpus = k.dicts.plcCorpus
         Assert.Equal(3, c.getBigramCount("<BOS>", "ខ្ញុំ"))
