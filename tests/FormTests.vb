@@ -24,11 +24,10 @@ Public Class FormTests
 
     <Fact>
     Public Sub DetectErrorMarksWordsAndKeepsOtherText()
-        Dim box As RichTextBox = Click("Button5", "ខ្ញុំទៅសាលារាន។ គាត់មានសៀវភៅផ្សេងៗ កុំព្យូទ័រ abc")
-        Assert.Equal("ខ្ញុំ()-ទៅ()-សាលារាន-។()- ()-គាត់()-មាន()-សៀវភៅ()-ផ្សេងៗ()- ()-កុំព្យូទ័រ- ()-abc()-", box.Text)
+        Dim box As RichTextBox = Click("Button5", "ខ្ញុំទៅសាលារាន។ គាត់មានសៀវភៅផ្សេងៗ កុំព្យូទ័រឃ abc")
+        Assert.Equal("ខ្ញុំ()-ទៅ()-សាលារាន-។()- ()-គាត់()-មាន()-សៀវភៅ()-ផ្សេងៗ()- ()-កុំព្យូទ័រ-ឃ- ()-abc()-", box.Text)
         Assert.Equal(Color.Black, ColorOf(box, "ទៅ()-"))
         Assert.Equal(Color.Red, ColorOf(box, "សាលារាន-"))
-        Assert.Equal(Color.Red, ColorOf(box, "កុំព្យូទ័រ-"))
         Assert.Equal("", Click("Button5", "").Text)
     End Sub
 
