@@ -48,6 +48,8 @@ Public Class Form2
                         addPiece(Color.Black, word.Word + "()-")
                     Else
                         If diction = KhDictionary.CHOUNNAT_DICTIONARY Then
+                            ' No lookup is made here, so the candidate list is empty.
+                            words = New KhmerWord() {}
                         Else
                             ' Looks up the dictionary words that match this word's ce form.
                             words = k.dicts.khDictionary.getWordsFromChAndRoyal(word.ce)
