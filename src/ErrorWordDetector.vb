@@ -354,22 +354,22 @@ Public Class ErrorWordDetector
     End Function
 
     ''' <summary>
-    ''' Sums |log2(ipb / N)| over positions, and getBestSegments prefers smaller sums. Position 0
-    ''' scores the pair (&lt;BOS&gt;, first word) with &lt;BOS&gt; as history. The last position
-    ''' scores (last word, &lt;EOS&gt;) with the last word as history. Every other position scores
-    ''' the preceding word followed by the current one.
+    ''' Sums |log2(ipb / N)| over positions 0 to the word count, and getBestSegments prefers smaller
+    ''' sums. Position 0 scores the pair (&lt;BOS&gt;, first word) with &lt;BOS&gt; as history. The
+    ''' position after the last word scores (last word, &lt;EOS&gt;) with the last word as history.
+    ''' Every other position scores the preceding word followed by the current one.
     ''' </summary>
     Public Function wittenBellLogProbability(ByVal ArrWords() As String) As Double
         Dim bigramCount As Integer, i As Int16, T As Integer, preWord As String
         Dim N As Integer, Z As Integer, ipb As Double = 0.0#, sum As Double = 0.0#
         Try
-            For i = 0 To ArrWords.Length - 1
+            For i = 0 To ArrWords.Length
                 If i = 0 Then
                     bigramCount = dicts.plcCorpus.getBigramCount("<BOS>", ArrWords(i))
                     preWord = "<BOS>"
-                ElseIf i = ArrWords.Length - 1 Then
-                    bigramCount = dicts.plcCorpus.getBigramCount(ArrWords(i), "<EOS>")
-                    preWord = ArrWords(i)
+                ElseIf i = ArrWords.Length Then
+                    bigramCount = dicts.plcCorpus.getBigramCount(ArrWords(i - 1), "<EOS>")
+                    preWord = ArrWords(i - 1)
                 Else
                     bigramCount = dicts.plcCorpus.getBigramCount(ArrWords(i - 1), ArrWords(i))
                     preWord = ArrWords(i - 1)
@@ -400,19 +400,19 @@ Public Class ErrorWordDetector
 
     ''' <summary>
     ''' Uses the same per-position estimates as wittenBellLogProbability, but multiplies them
-    ''' without dividing by N, so the result is a raw product. An empty array returns 1.
+    ''' without dividing by N, so the result is a raw product.
     ''' </summary>
     Public Function wittenBellProbability(ByVal ArrWords() As String) As Double
         Dim bigramCount As Integer, i As Int16, T As Integer, preWord As String
         Dim N As Integer, Z As Integer, ipb As Double = 0.0#, num As Double = 1.0#
         Try
-            For i = 0 To ArrWords.Length - 1
+            For i = 0 To ArrWords.Length
                 If i = 0 Then
                     bigramCount = dicts.plcCorpus.getBigramCount("<BOS>", ArrWords(i))
                     preWord = "<BOS>"
-                ElseIf i = ArrWords.Length - 1 Then
-                    bigramCount = dicts.plcCorpus.getBigramCount(ArrWords(i), "<EOS>")
-                    preWord = ArrWords(i)
+                ElseIf i = ArrWords.Length Then
+                    bigramCount = dicts.plcCorpus.getBigramCount(ArrWords(i - 1), "<EOS>")
+                    preWord = ArrWords(i - 1)
                 Else
                     bigramCount = dicts.plcCorpus.getBigramCount(ArrWords(i - 1), ArrWords(i))
                     preWord = ArrWords(i - 1)

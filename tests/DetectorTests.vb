@@ -70,12 +70,13 @@ Public Class DetectorTests
     End Sub
 
     <Fact>
-    Public Sub WittenBellScoresASeenAndAnUnseenPair()
+    Public Sub WittenBellScoresEveryPairFromBOSToEOS()
         ' (<BOS>, ខ្ញុំ) is seen 3 times, <BOS> has T = 3 followers in N = 5 pairs: 3·5/8 = 1.875.
+        ' (ខ្ញុំ, ទៅ) is seen once, ខ្ញុំ has T = N = 3: 1·3/6 = 0.5, over N it is 1/6.
         ' (ទៅ, <EOS>) is unseen, ទៅ has T = N = 1 and V = 16: (1/(16² − 1))·(1/2) = 1/510.
         Dim words As String() = {"ខ្ញុំ", "ទៅ"}
-        Assert.Equal(Math.Abs(Math.Log(1.875 / 5, 2)) + Math.Log(510, 2), k.wittenBellLogProbability(words), 9)
-        Assert.Equal(1.875 / 510, k.wittenBellProbability(words), 12)
+        Assert.Equal(Math.Abs(Math.Log(1.875 / 5, 2)) + Math.Log(6, 2) + Math.Log(510, 2), k.wittenBellLogProbability(words), 9)
+        Assert.Equal(1.875 * 0.5 / 510, k.wittenBellProbability(words), 12)
     End Sub
 
     <Fact>
