@@ -127,7 +127,7 @@ Public Class ErrorWordDetector
                 While i < sentence.Length AndAlso ceGen.kccGen.chrRecognizer.isKhmerCharacter(sentence.Chars(i)) = False
                     ' Pending text is flushed before the whitespace item so that order is kept;
                     ' for example, "ab cd" yields "ab", " ", "cd".
-                    If sentence.Chars(i) = " " OrElse sentence.Chars(i) = vbTab OrElse sentence.Chars(i) = vbCrLf Then
+                    If sentence.Chars(i) = " " OrElse sentence.Chars(i) = vbTab OrElse sentence.Chars(i) = vbCr OrElse sentence.Chars(i) = vbLf Then
                         If ceString <> "" Then
                             totals.Add(New SegWord(ceString, True))
                         End If
