@@ -572,9 +572,13 @@ Public Class ErrorWordDetector
         ' The sweep keeps count as the furthest end reached by any word starting at or before it.
         ' A start beyond count means no word bridges the gap, so count is recorded as a break.
         ' Example: four syllables with words 1–1, 1–2, 2–2, 3–4 and 4–4 give breaks [2, 4]. This
-        ' relies on states(0) holding at least one state, which getStates guarantees.
+        ' relies on states(0) holding at least one state, which getStates guarantees for any
+        ' non-empty phrase; an empty phrase has no states and no breaks.
         Dim i As Int32, j As Int32, RS As ArrayList = New ArrayList, count As Int32 = 0
         Try
+            If states.Length = 0 Then
+                Return RS
+            End If
 
 
             count = states(0)(0).final

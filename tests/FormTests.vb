@@ -35,5 +35,6 @@ Public Class FormTests
     Public Sub PossibleSegmentationListsEachSplitOnItsOwnLine()
         Dim lines As String() = Click("Button2", "ខ្ញុំធ្វើការងារ").Text.Split(New Char() {ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
         Assert.Equal(New String() {"ខ្ញុំ-", "ធ្វើ-ការ-ងារ-", "ធ្វើ-ការងារ-", "ធ្វើការ-ងារ-"}, lines)
+        Assert.Equal("", Click("Button2", "").Text)
     End Sub
 End Class
