@@ -238,7 +238,7 @@ Public Class ErrorWordDetector
                             ' valid, and a miss in all three leaves it invalid.
                             totals.Add(New SegWord(arrWords(j), True, Nothing, "Place"))
                             ' Exist Romans
-                        ElseIf CBool(dicts.existRomans(arrWords(j))) Then
+                        ElseIf dicts.existRomans(arrWords(j)) Then
                             totals.Add(New SegWord(arrWords(j), True, Nothing, "Roman"))
                             ' Exist word Organizations
                         ElseIf dicts.existOrganization(arrWords(j)) Then
@@ -640,7 +640,7 @@ Public Class ErrorWordDetector
                                 states.Add(New State(iniword, ce, ini_pos, final_pos, True, "Organization"))
                             ElseIf dicts.existPlace(iniword) Then
                                 states.Add(New State(iniword, ce, ini_pos, final_pos, True, "Place"))
-                            ElseIf CBool(dicts.existRomans(iniword)) Then
+                            ElseIf dicts.existRomans(iniword) Then
                                 states.Add(New State(iniword, ce, ini_pos, final_pos, True, "ROMAN"))
                             End If
                         End If
@@ -652,7 +652,7 @@ Public Class ErrorWordDetector
                                 states.Add(New State(iniword, ce, ini_pos, final_pos, True, "Organization"))
                             ElseIf dicts.existPlace(iniword) Then
                                 states.Add(New State(iniword, ce, ini_pos, final_pos, True, "Place"))
-                            ElseIf CBool(dicts.existRomans(iniword)) Then
+                            ElseIf dicts.existRomans(iniword) Then
                                 states.Add(New State(iniword, ce, ini_pos, final_pos, True, "ROMAN"))
                             End If
 
