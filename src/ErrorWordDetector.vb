@@ -222,8 +222,7 @@ Public Class ErrorWordDetector
                         If dicts.khDictionary.existWordInChAndRoyal(CE, arrWords(j)) Then
                             totals.Add(New SegWord(arrWords(j), True))
                         Else
-                            Dim ss() As KhmerWord = dicts.khDictionary.getWordsFromChAndRoyal(CE)
-                            If ss Is Nothing Then
+                            If dicts.khDictionary.getWordsFromChAndRoyal(CE) Is Nothing Then
                                 totals.Add(New SegWord(arrWords(j), False))
                             Else
                                 totals.Add(New SegWord(arrWords(j), False, CE))
@@ -329,7 +328,7 @@ Public Class ErrorWordDetector
     ''' the only candidate of a part that has one.
     ''' </summary>
     Public Function getTheMaxTwoSegments(ByVal seg As Collection) As String()()
-        Dim i As Int32, j As Int32, arrMax(,) As String, MIN As Double = 30000, s As Double
+        Dim i As Int32, j As Int32, MIN As Double = 30000, s As Double
         Dim j2 As Int32, MIN2 As Double = 30000
         Try
             For i = 1 To seg.Count
