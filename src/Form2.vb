@@ -1,7 +1,7 @@
 Imports TALRITECSearchEngine
 
 ''' <summary>
-''' Test form for the detector: every button reads rtxInput, runs it through the shared detector k
+''' Test form for the detector: every button reads rtxInput, runs it through the shared detector
 ''' and replaces or rebuilds the text of rtxEditDistance.
 ''' </summary>
 Public Class Form2
@@ -20,7 +20,7 @@ Public Class Form2
     ''' One detector, built for CHOUNNAT segmentation, serves all three buttons; it supplies
     ''' segmentation, CE generation through ceGen, and dictionaries through dicts.
     ''' </summary>
-    Private k As New ErrorWordDetector(SegmentationAlgorithm.CHOUNNAT)
+    Private detector As New ErrorWordDetector(SegmentationAlgorithm.CHOUNNAT)
 
     ''' <summary>
     ''' Each piece is added at the end of the cleared box by addPiece, in its own color.
@@ -32,7 +32,7 @@ Public Class Form2
         Dim diction As KhDictionary = KhDictionary.CHOUNNAT_DICTIONARY
         Dim collSegWord As Collection
 
-        collSegWord = k.getBestSegmentations(rtxInput.Text, diction, SegmentationAlgorithm.CHOUNNAT)
+        collSegWord = detector.getBestSegmentations(rtxInput.Text, diction, SegmentationAlgorithm.CHOUNNAT)
 
         rtxEditDistance.Text = ""
         For Each word In collSegWord
@@ -52,7 +52,7 @@ Public Class Form2
                             words = New KhmerWord() {}
                         Else
                             ' Looks up the dictionary words that match this word's ce form.
-                            words = k.dicts.khDictionary.getWordsFromChAndRoyal(word.ce)
+                            words = detector.dicts.khDictionary.getWordsFromChAndRoyal(word.ce)
                         End If
 
                         ceWords = word.Word + "("
@@ -89,7 +89,7 @@ Public Class Form2
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' Replaces the output with the CE form of the whole input.
-        rtxEditDistance.Text = k.ceGen.generateCE(rtxInput.Text)
+        rtxEditDistance.Text = detector.ceGen.generateCE(rtxInput.Text)
     End Sub
 
     ''' <summary>
@@ -97,7 +97,7 @@ Public Class Form2
     ''' Each item is printed on its own line, for example {"ab","c"} gives "ab-c-".
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim arrComp As Collection() = k.getSegments(rtxInput.Text, KhDictionary.MIX_DICTIONARY)
+        Dim arrComp As Collection() = detector.getSegments(rtxInput.Text, KhDictionary.MIX_DICTIONARY)
         Dim strSeg As String
         For i As Integer = 0 To arrComp.Length - 1
             ' Visual Basic Collection indexes start at 1, so j runs from 1 to Count.
