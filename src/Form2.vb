@@ -150,13 +150,13 @@ Public Class StateCollection
 End Class
 
 ''' <summary>
-''' One segmentation entry: an initial word, a syllable, an initial and final integer position, a
+''' One segmentation entry: an initial word, its CE key, an initial and final integer position, a
 ''' found flag and an optional tag.
 ''' </summary>
 Public Class State
-    Public Sub New(ByVal iniW As String, ByVal syl As String, ByVal ini As Integer, ByVal fi As Integer, ByVal found As Boolean)
+    Public Sub New(ByVal iniW As String, ByVal ce As String, ByVal ini As Integer, ByVal fi As Integer, ByVal found As Boolean)
         Me.iniW = iniW
-        Me.syl = syl
+        Me.ceKey = ce
         Me.ini = ini
         Me.fi = fi
         f = found
@@ -165,9 +165,9 @@ Public Class State
     ''' <summary>
     ''' Same as the first constructor but also sets tag, which the first one leaves as Nothing.
     ''' </summary>
-    Public Sub New(ByVal iniW As String, ByVal syl As String, ByVal ini As Integer, ByVal fi As Integer, ByVal found As Boolean, ByVal tag As String)
+    Public Sub New(ByVal iniW As String, ByVal ce As String, ByVal ini As Integer, ByVal fi As Integer, ByVal found As Boolean, ByVal tag As String)
         Me.iniW = iniW
-        Me.syl = syl
+        Me.ceKey = ce
         Me.ini = ini
         Me.fi = fi
         f = found
@@ -184,13 +184,13 @@ Public Class State
             iniW = Value
         End Set
     End Property
-    Public Property syllable() As String
+    Public Property ce() As String
         Get
-            Return syl
+            Return ceKey
 
         End Get
         Set(ByVal Value As String)
-            syl = Value
+            ceKey = Value
         End Set
     End Property
     Public Property initial() As Integer
@@ -221,7 +221,7 @@ Public Class State
         End Set
     End Property
     Private iniW As String
-    Private syl As String
+    Private ceKey As String
     Private ini As Integer
     Private fi As Integer
     Private f As Boolean
