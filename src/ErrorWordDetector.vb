@@ -43,7 +43,7 @@ Public Class ErrorWordDetector
     ''' Sentence-end mark. It is kept out of Khmer runs so that it is emitted as its own SegWord.
     ''' </summary>
     Private Const KHAN As Int16 = 6100            ' ។ (&H17D4)
-    Private DELIMTER() As Char = {" "c, ControlChars.Cr, ControlChars.Tab, "។"c}
+    Private DELIMITER() As Char = {" "c, ControlChars.Cr, ControlChars.Tab, "។"c}
 
     ''' <summary>
     ''' Any failure while building either helper is rethrown as a plain Exception carrying only the
